@@ -230,7 +230,7 @@ internal sealed class _SmallBasicProgram
 		buttonvalue = Primitive.SetArrayValue(Primitive.SetArrayValue(buttonwidth + 2 * buttongap, buttonvalue[22], "x"), buttonvalue, 22);
 		buttonvalue = Primitive.SetArrayValue(Primitive.SetArrayValue(lastrow, buttonvalue[22], "y"), buttonvalue, 22);
 		buttonvalue = Primitive.SetArrayValue(Primitive.SetArrayValue(buttonwidth * 2 + buttongap, buttonvalue[22], "width"), buttonvalue, 22);
-		// "=" sits in the fourth column: 3 * 50 + 4 * 3 = 153.
+		// "=" sits in the fourth column: 3 * 50 + 4 * 3 = 162.
 		buttonvalue = Primitive.SetArrayValue(Primitive.SetArrayValue(buttonwidth * 3 + 4 * buttongap, buttonvalue[23], "x"), buttonvalue, 23);
 		buttonvalue = Primitive.SetArrayValue(Primitive.SetArrayValue(lastrow, buttonvalue[23], "y"), buttonvalue, 23);
 		buttonvalue = Primitive.SetArrayValue(Primitive.SetArrayValue(buttonwidth, buttonvalue[23], "width"), buttonvalue, 23);
