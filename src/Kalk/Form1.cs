@@ -245,6 +245,7 @@ namespace Kalk
             eval.Variables.Add("gr", pol);
             eval.Variables.Add("гр", pol);
 
+            FormBorderStyle = FormBorderStyle.None;
             DesktopLocation = new System.Drawing.Point((int)rk.GetValue("StartX", 100), (int)rk.GetValue("StartY", 100));
             Height = (int)rk.GetValue("Height", Height);
             Width = (int)rk.GetValue("Width", Width);
@@ -256,7 +257,6 @@ namespace Kalk
             {
                 textBox1.Items.Add((string)rk.GetValue("Item" + i.ToString(), 0));
             }
-            FormBorderStyle = FormBorderStyle.None;
             StartPosition = FormStartPosition.Manual;
             BackColor = Color.Lime;
             // Lime is the transparency key, so the form background becomes see-through and only

@@ -290,8 +290,6 @@ public class Form1Tests : IClassFixture<KalkFixture>
             Key(Keys.A);
             using (Form1 next = new Form1())
             {
-                // As on the running form, so that the stored size is not taken for a client size.
-                next.FormBorderStyle = FormBorderStyle.None;
                 typeof(Form1).GetMethod("Form1_Load", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(next, new object[] { next, EventArgs.Empty });
                 next.kh.KeyDown -= next.Kh_KeyEvent_down;
                 next.kh.KeyUp -= next.Kh_KeyEvent_up;
