@@ -589,6 +589,7 @@ namespace Kalk
         private void выходToolStripMenuItem_Click(object sender, EventArgs e)
         {
             savedata();
+            notifyIcon1.Dispose();
             Dispose();
             Application.Exit();
         }
