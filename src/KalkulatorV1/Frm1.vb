@@ -9,22 +9,22 @@ Public Class Frm1
     End Sub
 
     Private Sub BtnZbroji_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnZbroji.Click
-        ' Val reads only the leading number and takes a period as the decimal point: "3,5" gives
-        ' 3, and empty or text gives 0.
-        LblRez.Text = Val(TxtBox1.Text) + Val(TxtBox2.Text)
+        ' Val reads only the leading number and takes a period as the decimal point, so a comma
+        ' becomes a period first: "3,5" gives 3.5, and empty or text gives 0.
+        LblRez.Text = Val(TxtBox1.Text.Replace(",", ".")) + Val(TxtBox2.Text.Replace(",", "."))
     End Sub
 
     Private Sub BtnOduzmi_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOduzmi.Click
-        LblRez.Text = Val(TxtBox1.Text) - Val(TxtBox2.Text)
+        LblRez.Text = Val(TxtBox1.Text.Replace(",", ".")) - Val(TxtBox2.Text.Replace(",", "."))
     End Sub
 
     Private Sub BtnPomnozi_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPomnozi.Click
-        LblRez.Text = Val(TxtBox1.Text) * Val(TxtBox2.Text)
+        LblRez.Text = Val(TxtBox1.Text.Replace(",", ".")) * Val(TxtBox2.Text.Replace(",", "."))
     End Sub
 
     Private Sub BtnPodijeli_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPodijeli.Click
         ' Val returns Double, so a zero divisor gives Infinity or NaN rather than an exception.
-        LblRez.Text = Val(TxtBox1.Text) / Val(TxtBox2.Text)
+        LblRez.Text = Val(TxtBox1.Text.Replace(",", ".")) / Val(TxtBox2.Text.Replace(",", "."))
     End Sub
 
     Private Sub BtnIzlaz_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnIzlaz.Click

@@ -19,8 +19,8 @@ Public Class Frm1Tests
     End Sub
 
     <Fact>
-    Public Sub ValReadsLeadingNumberAndZeroDivisorGivesNoException()
-        Assert.Equal("3", Racunaj("BtnZbroji_Click", "3,5", ""))
+    Public Sub ValReadsCommaAsDecimalPointAndZeroDivisorGivesNoException()
+        Assert.Equal(CStr(4.75), Racunaj("BtnZbroji_Click", "3,5", "1,25"))
         Assert.Equal(CStr(Double.PositiveInfinity), Racunaj("BtnPodijeli_Click", "1", "0"))
         Assert.Equal(CStr(Double.NaN), Racunaj("BtnPodijeli_Click", "0", ""))
     End Sub
