@@ -541,7 +541,7 @@ namespace Kalk
             {
                 e.SuppressKeyPress = true;
                 textBox1_TextChanged(sender, new EventArgs());
-                if (lasta != "err")
+                if ((lasta != "err") & (lasta != ""))
                 {
                     Clipboard.SetText(lasta);
                 }
@@ -698,6 +698,7 @@ namespace Kalk
             {
                 key.DeleteValue("Ar360Calculator", false);
             }
+            key.Close();
         }
         private bool IsStartupItem()
         {
@@ -752,6 +753,8 @@ namespace Kalk
             Pen pen = new Pen(Color.DarkGray);
             pen.Width = 5;
             g.DrawRectangle(pen, textBox1.Location.X, textBox1.Location.Y, textBox1.Width, textBox1.Height);
+            pen.Dispose();
+            g.Dispose();
         }
 
         private void button1_Paint(object sender, PaintEventArgs e)
@@ -767,6 +770,7 @@ namespace Kalk
             pen.Color = Color.DarkGray;
             pen.Width = 5;
             g.DrawRectangle(pen, 0, 0, button1.Width, button1.Height);
+            pen.Dispose();
         }
         private void Form1_VisibleChanged(object sender, EventArgs e)
         {
