@@ -156,7 +156,6 @@ namespace Kalk
                     vis = true;
                     byte[] keys = new byte[256];
                     GetKeyboardState(ref keys[0]);
-                    bool numlsoft = keys[NumLock] != 1;
                     Visible = vis;
                     TopMost = vis;
                     Focus(); textBox1.Focus(); textBox1.Select();
@@ -165,7 +164,7 @@ namespace Kalk
                 }
                 else
                 {
-                    if ((vis))
+                    if (vis)
                     {
                         dovisonup = true;
                     }
@@ -194,7 +193,6 @@ namespace Kalk
                     vis = false;
                     byte[] keys = new byte[256];
                     GetKeyboardState(ref keys[0]);
-                    bool numlsoft = keys[NumLock] != 1;
                     TopMost = vis;
                     Visible = vis;
                     Console.WriteLine("Kh2 - " + dovis);
@@ -216,12 +214,11 @@ namespace Kalk
 
         private void Form1_Load(object sender, EventArgs e)
         {
-            String version = Application.ProductVersion;
             // All settings and history live under this key in HKEY_CURRENT_USER; it is created
             // when absent.
             rk = Registry.CurrentUser.CreateSubKey(@"Software\brivavio\Calculator");
             автозагрузкаToolStripMenuItem.Checked = IsStartupItem();
-            double pol = (double)System.Math.PI / 180.0;
+            double pol = Math.PI / 180.0;
             // Preset bar cross-section areas; ф16 gives 2.011, so "3*ф16" is the area of three
             // such bars.
             eval.Variables.Add("ф4", 0.126);
@@ -246,7 +243,7 @@ namespace Kalk
             eval.Variables.Add("гр", pol);
 
             FormBorderStyle = FormBorderStyle.None;
-            DesktopLocation = new System.Drawing.Point((int)rk.GetValue("StartX", 100), (int)rk.GetValue("StartY", 100));
+            DesktopLocation = new Point((int)rk.GetValue("StartX", 100), (int)rk.GetValue("StartY", 100));
             Height = (int)rk.GetValue("Height", Height);
             Width = (int)rk.GetValue("Width", Width);
             format1 = (string)rk.GetValue("Format1", format1);
@@ -309,7 +306,7 @@ namespace Kalk
 
             qstring = textBox1.Text;
 
-            String zap = System.Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator;
+            String zap = Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator;
 
             try
             {
@@ -679,7 +676,7 @@ namespace Kalk
             dovis = false;
             byte[] keys = new byte[256];
             GetKeyboardState(ref keys[0]);
-            int num = GetKeyState(0x90) & 0xffff;
+            int num = GetKeyState(NumLock) & 0xffff;
             if(num == 0)
             {
                 PressKeyboardButton(Keys.NumLock);
@@ -689,10 +686,10 @@ namespace Kalk
 
         private void AddApplicationToStartup()
         {
-            RegistryKey key = (Registry.CurrentUser).OpenSubKey(@"SOFTWARE\Microsoft\Windows\CurrentVersion\Run", true);
+            RegistryKey key = Registry.CurrentUser.OpenSubKey(@"SOFTWARE\Microsoft\Windows\CurrentVersion\Run", true);
             if (автозагрузкаToolStripMenuItem.Checked)
             {
-                key.SetValue("Ar360Calculator", Application.ExecutablePath.ToString());
+                key.SetValue("Ar360Calculator", Application.ExecutablePath);
             }
             else
             {
@@ -706,8 +703,8 @@ namespace Kalk
             {
                 // Any failure, including an absent value, counts as not registered; the entry also
                 // needs to match the current executable path.
-                RegistryKey key = (Registry.CurrentUser).OpenSubKey(@"Software\Microsoft\Windows\CurrentVersion\Run", true);
-                if (key.GetValue("Ar360Calculator").ToString() != Application.ExecutablePath.ToString())
+                RegistryKey key = Registry.CurrentUser.OpenSubKey(@"Software\Microsoft\Windows\CurrentVersion\Run", true);
+                if (key.GetValue("Ar360Calculator").ToString() != Application.ExecutablePath)
                 {
                     return false;
                 }

@@ -201,8 +201,8 @@ internal sealed class _SmallBasicProgram
 			c = 1;
 			while (c <= columns)
 			{
-				// Nothing reads this value; each button's x is stored from the same formula on
-				// line 198.
+				// Nothing reads this value; each button's x is stored from the same formula just
+				// below.
 				thisbuttonx = (c - 1) * buttonwidth + (c) * buttongap;
 				if (buttonvalue[(r - 1) * columns + c]["legend"] == "=")
 				{
